@@ -75,7 +75,7 @@ namespace Privano.Neo.ImportCert.Resources
         }
         
         /// <summary>
-        ///   HelpFilePath に類似しているローカライズされた文字列を検索します。
+        ///   Help.txt に類似しているローカライズされた文字列を検索します。
         /// </summary>
         internal static string HelpFilePath {
             get {
