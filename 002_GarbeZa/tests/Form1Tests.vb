@@ -13,6 +13,7 @@ Public Class Form1Tests
     Implements IDisposable
 
     Private Const Header As String = "会社コード,12,出荷日,2026,年,12,月,14,日,取引先さま名,テスト商事,取引先コード,345,納入センター,東京センター,納品方法,集荷"
+    Private Shared ReadOnly Schema As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CENTER_DELIVERY_DETAILS.xsd")
     Private ReadOnly form As Form1
     Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private ReadOnly output As New StringWriter
@@ -69,7 +70,7 @@ Public Class Form1Tests
         Dim text = output.ToString()
         Assert.StartsWith(firstLine & Environment.NewLine, text)
         Dim ds As New DataSet
-        ds.ReadXmlSchema(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CENTER_DELIVERY_DETAILS.xsd"))
+        ds.ReadXmlSchema(Schema)
         ds.ReadXml(New StringReader(text.Substring(firstLine.Length)))
         Return ds.Tables(0).Rows
     End Function
@@ -145,7 +146,7 @@ Public Class Form1Tests
     <Fact>
     Public Sub OutPintWithType0ShowsThePreview()
         Dim ds As New DataSet
-        ds.ReadXmlSchema(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CENTER_DELIVERY_DETAILS.xsd"))
+        ds.ReadXmlSchema(Schema)
         Dim row = ds.Tables(0).NewRow()
         row("CDD_FINL_DELV_NAME") = "本店"
         ds.Tables(0).Rows.Add(row)
