@@ -99,17 +99,21 @@ namespace Privano.Neo.ImportCert
         {
             try
             {
-                X509Certificate2 cert = new X509Certificate2(Parameters.CertFile);
-                StoreName storeName = GetStoreName();
-                StoreLocation storeLocation = GetLocation();
-                // LocalMachine stores need write rights on the machine store, so Open can fail
-                // without elevation; that failure reaches Main as a generic Exception and gives
-                // exit code 1.
-                X509Store store = new X509Store(storeName, storeLocation);
-               
-                store.Open(OpenFlags.ReadWrite);
-                store.Add(cert);
-                store.Close();
+                using (X509Certificate2 cert = new X509Certificate2(Parameters.CertFile))
+                {
+                    StoreName storeName = GetStoreName();
+                    StoreLocation storeLocation = GetLocation();
+                    // LocalMachine stores need write rights on the machine store, so Open can fail
+                    // without elevation; that failure reaches Main as a generic Exception and gives
+                    // exit code 1. The using blocks release the store and the certificate either
+                    // way.
+                    using (X509Store store = new X509Store(storeName, storeLocation))
+                    {
+                        store.Open(OpenFlags.ReadWrite);
+                        store.Add(cert);
+                        store.Close();
+                    }
+                }
             }
             catch (ImportCertException ex)
             {

@@ -31,7 +31,8 @@ Public Class Form1
     ''' </summary>
     Private box_quant_page As Integer = 0 '個口
     ''' <summary>
-    ''' Box total for the whole file. It is cleared after the file has been read.
+    ''' Box total for the whole file. It is cleared when a run starts and after the file has been
+    ''' read.
     ''' </summary>
     Private box_quant_all As Integer = 0 '個口合計
     Private startship_num As String ' 始荷番
@@ -127,6 +128,9 @@ Public Class Form1
             iRow = 1
             CountA = 0
             CountB = 0
+            ' A run stopped by an error leaves its sums behind, so each run starts from zero.
+            box_quant_page = 0
+            box_quant_all = 0
             Me.Cursor = Cursors.WaitCursor
             '印刷ボタンを使用不可
             Button1.Enabled = False
@@ -861,14 +865,14 @@ endpro:
             For i = 0 To (myAl.Count - 1)
                 aStr = myAl.Item(i)
                 ' Inside a quoted field, pieces are joined until one ends with a quote. The commas
-                ' removed by Split are not put back, so "1,234" becomes 1234.
+                ' removed by Split are put back, so "1,234" stays 1,234.
                 If myquoFlg = True Then
                     If Strings.Right(aStr, 1) = DBLQUOT Then
-                        oneStr = oneStr & Mid(aStr, 1, aStr.Length - 1)
+                        oneStr = oneStr & COMMA & Mid(aStr, 1, aStr.Length - 1)
                         myquoFlg = False
                         myAl1.Add(oneStr)
                     Else
-                        oneStr = oneStr & aStr
+                        oneStr = oneStr & COMMA & aStr
                     End If
                 Else
                     If Strings.Left(aStr, 1) = DBLQUOT Then
@@ -895,7 +899,7 @@ endpro:
             If myquoFlg = True Then
                 Return False
             End If
-            rtnStr = myAl1.ToArray(oneStr.GetType)
+            rtnStr = myAl1.ToArray(GetType(String))
         Else
             rtnStr = strLine.Split(COMMA)
         End If

@@ -123,6 +123,18 @@ Public Class Form1Tests
         Assert.True(form.Button1.Enabled)
     End Sub
 
+    <Fact>
+    Public Sub ARunAfterAStoppedRunStartsItsBoxTotalsFromZero()
+        PrintStart(WriteCsv(Header,
+                            "店名,本店,店コード,7,個口,3,始荷番,45,部門,5,仕入伝票,1",
+                            "店名,支店,店コード,X8,個口,2,始荷番,46,部門,6,仕入伝票,11"))
+        PrintStart(WriteCsv(Header, "店名,本店,店コード,7,個口,3,始荷番,45,部門,5,仕入伝票,1"))
+
+        Assert.Equal({"型エラー:【店コード】は数値で入力してください。"}, dialogs)
+        Dim row = PrintedRows("printer: CENTER_DELIVERY_DETAILS")(0)
+        Assert.Equal({"3", "3"}, {row("CDD_BOX_QUANT_PAGE"), row("CDD_BOX_QUANT_ALL")})
+    End Sub
+
     <Theory>
     <InlineData("", Nothing, "入力ファイルパスエラー:ファイルパスが入力されていません。")>
     <InlineData("missing.csv", Nothing, "ファイル存在エラー:指定したファイルは存在しません。")>
@@ -161,7 +173,7 @@ Public Class Form1Tests
         Dim fields() As String = Nothing
 
         Assert.True(form.CSV2StrAry("店名,""本,店"","""",7", fields))
-        Assert.Equal({"店名", "本店", "", "7"}, fields)
+        Assert.Equal({"店名", "本,店", "", "7"}, fields)
         Assert.True(form.CSV2StrAry("a,b,,c", fields))
         Assert.Equal({"a", "b", "", "c"}, fields)
         Assert.False(form.CSV2StrAry("a,""b,c", fields))
