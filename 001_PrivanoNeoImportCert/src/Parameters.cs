@@ -148,12 +148,10 @@ namespace Privano.Neo.ImportCert
             // Each call starts with an empty map, so options from an earlier call never carry
             // over.
             _options = new Dictionary<string, string>();
-            var tempErrorMessage = string.Empty;
             var tempBeforeOption = string.Empty;
             if (args.Length < 1)
             {
-                tempErrorMessage = Resources.Statements.ArgumentNotSet;
-                throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.ArgumentNotSet);
             }
 
             // Arguments must come in pairs of option then value; tempBeforeOption holds the
@@ -166,8 +164,7 @@ namespace Privano.Neo.ImportCert
                     // before Substring is used.
                     if (arg.Length <= 1)
                     {
-                        tempErrorMessage = Resources.Statements.OptionDuplicated;
-                        throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                        throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.OptionDuplicated);
                     }
 
                     if (arg.Substring(0, 1).Equals("-"))
@@ -175,16 +172,14 @@ namespace Privano.Neo.ImportCert
                         tempBeforeOption = checkOptionContains(arg);
                         if (tempBeforeOption.Equals(string.Empty))
                         {
-                            tempErrorMessage = Resources.Statements.OptionDuplicated;
-                            throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                            throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.OptionDuplicated);
                         }
 
                         // Each option may appear once; "-Store Root -Store Root" fails here with
                         // OptionRepeated.
                         if (_options.Keys.Contains(tempBeforeOption))
                         {
-                            tempErrorMessage = Resources.Statements.OptionRepeated;
-                            throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                            throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.OptionRepeated);
                         }
 
                         // The empty value marks an option seen without a value yet; if the
@@ -193,8 +188,7 @@ namespace Privano.Neo.ImportCert
                     }
                     else
                     {
-                        tempErrorMessage = Resources.Statements.OptionDuplicated;
-                        throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                        throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.OptionDuplicated);
                     }
                 }
                 else
@@ -203,8 +197,7 @@ namespace Privano.Neo.ImportCert
                     // treated as a missing value.
                     if (!checkOptionContains(arg).Equals(string.Empty))
                     {
-                        tempErrorMessage = Resources.Statements.OptionNotSpecified;
-                        throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                        throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.OptionNotSpecified);
                     }
 
                     // Remove then Add replaces the empty placeholder entry added when the option
@@ -221,7 +214,6 @@ namespace Privano.Neo.ImportCert
         /// </summary>
         public static void CheckMainOptions()
         {
-            var tempErrorMessage = string.Empty;
             var tempValue = string.Empty;
 
             // Only -Store is acted on here; -Location is accepted by Analyze but never read, and
@@ -230,8 +222,7 @@ namespace Privano.Neo.ImportCert
             {
                 if (_options.TryGetValue(key, out tempValue).Equals(false))
                 {
-                    tempErrorMessage = Resources.Statements.OptionNotSpecified;
-                    throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                    throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.OptionNotSpecified);
                 }
 
                 if (key.Equals(Parameters.Options.Store.ToString()))
@@ -248,8 +239,7 @@ namespace Privano.Neo.ImportCert
                     }
                     else
                     {
-                        tempErrorMessage = Resources.Statements.StoreNotSpecified;
-                        throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                        throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.StoreNotSpecified);
                     }
                 }
             }
@@ -260,15 +250,13 @@ namespace Privano.Neo.ImportCert
         /// </summary>
         public static void CheckSubOptions()
         {
-            var tempErrorMessage = string.Empty;
             var tempValue = string.Empty;
 
             foreach (var key in _options.Keys)
             {
                 if (_options.TryGetValue(key, out tempValue).Equals(false))
                 {
-                    tempErrorMessage = Resources.Statements.OptionNotSpecified;
-                    throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                    throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.OptionNotSpecified);
                 }
 
                 // A trailing "-CertFile" with no value leaves an empty string and fails with
@@ -277,8 +265,7 @@ namespace Privano.Neo.ImportCert
                 {
                     if (tempValue.Equals(string.Empty))
                     {
-                        tempErrorMessage = Resources.Statements.CertFileNotSpecified;
-                        throw new ImportCertException(ResultCodes.OptionValue, tempErrorMessage);
+                        throw new ImportCertException(ResultCodes.OptionValue, Resources.Statements.CertFileNotSpecified);
                     }
 
                     CertFile = tempValue;
@@ -289,8 +276,7 @@ namespace Privano.Neo.ImportCert
             // passed its own check.
             if (Store.Equals(StoreValues.none))
             {
-                tempErrorMessage = Resources.Statements.StoreNotSpecified;
-                throw new ImportCertException(ResultCodes.Parameter, tempErrorMessage);
+                throw new ImportCertException(ResultCodes.Parameter, Resources.Statements.StoreNotSpecified);
             }
 
             if (!CertFile.Equals(string.Empty))
@@ -302,20 +288,17 @@ namespace Privano.Neo.ImportCert
                     var fi = new FileInfo(CertFile);
                     if (!fi.Exists)
                     {
-                        tempErrorMessage = Resources.Statements.CertFileNotCorrect;
-                        throw new ImportCertException(ResultCodes.OptionValue, tempErrorMessage);
+                        throw new ImportCertException(ResultCodes.OptionValue, Resources.Statements.CertFileNotCorrect);
                     }
                 }
                 catch (Exception ex)
                 {
-                    tempErrorMessage = Resources.Statements.CertFileNotCorrect;
-                    throw new ImportCertException(ResultCodes.OptionValue, tempErrorMessage, ex);
+                    throw new ImportCertException(ResultCodes.OptionValue, Resources.Statements.CertFileNotCorrect, ex);
                 }
             }
             else
             {
-                tempErrorMessage = Resources.Statements.CertFileNotSpecified;
-                throw new ImportCertException(ResultCodes.OptionValue, tempErrorMessage);
+                throw new ImportCertException(ResultCodes.OptionValue, Resources.Statements.CertFileNotSpecified);
             }
         }
     }

@@ -139,16 +139,14 @@ namespace Privano.Neo.ImportCert
                 // Reached only if Store is still none; CheckSubOptions normally rejects that
                 // earlier.
                 default:
-                    var msg = Resources.Statements.StoreNotSpecified;
-                    throw new ImportCertException(ResultCodes.OptionValue, msg);
+                    throw new ImportCertException(ResultCodes.OptionValue, Resources.Statements.StoreNotSpecified);
             }
             return storeName;
         }
 
         private static StoreLocation GetLocation()
         {
-            StoreLocation retVal = StoreLocation.LocalMachine;
-            return retVal;
+            return StoreLocation.LocalMachine;
         }
 
     }
