@@ -44,8 +44,7 @@ Public Class Form1
     Private trade_num5 As String
 
     ''' <summary>
-    ''' Button1_Click tests page breaks against page_row for the page box total, but against the
-    ''' literal 25 for repeating store columns and for CDD_TEWNTYFIVE_F. Keep these equal.
+    ''' Rows on one printed page. Button1_Click starts a new page after every page_row rows.
     ''' </summary>
     Private page_row As Integer = 25 ' 1ページ最大行数
 
@@ -437,7 +436,7 @@ Public Class Form1
                             ' continuation rows only add one further down. When the previous row
                             ' closed a page (25, 50, ...), this row opens the next page, so the
                             ' store code, start number and department are repeated on it.
-                            If x = 1 Or CountB Mod 25 = 0 Then
+                            If x = 1 Or CountB Mod page_row = 0 Then
                                 NewRow("CDD_FINL_DELV_CD") = finl_delv_code
                                 NewRow("CDD_START_SHIP_NUM") = startship_num
                                 NewRow("CDD_CATEG") = categ
@@ -529,7 +528,7 @@ Public Class Form1
                             NewRow("CDD_COUNT_ROW") = CountB
                             ' Marks the first row of every page after the first: rows 26, 51, 76
                             ' and so on.
-                            If CountB Mod 25 = 1 And CountB <> 1 Then
+                            If CountB Mod page_row = 1 And CountB <> 1 Then
                                 NewRow("CDD_TEWNTYFIVE_F") = "1"
                             Else
                                 NewRow("CDD_TEWNTYFIVE_F") = ""
@@ -726,9 +725,9 @@ Public Class Form1
                         NewRow("CDD_DIRCT_DELV_NAME") = dirct_delv_name
                         NewRow("CDD_SHIP_SYSTEM") = ship_system
                         ' Same test as in the loop above. It runs before CountB is raised for this
-                        ' row, so a multiple of 25 means the previous row ended a page and this
-                        ' row starts a new one.
-                        If CountC = 0 Or CountB Mod 25 = 0 Then
+                        ' row, so a multiple of page_row means the previous row ended a page and
+                        ' this row starts a new one.
+                        If CountC = 0 Or CountB Mod page_row = 0 Then
                             NewRow("CDD_FINL_DELV_CD") = finl_delv_code
                             NewRow("CDD_START_SHIP_NUM") = startship_num
                             NewRow("CDD_CATEG") = categ
@@ -761,7 +760,7 @@ Public Class Form1
                         NewRow("CDD_TRADE_NUMBER4") = trade_num4
                         NewRow("CDD_TRADE_NUMBER5") = trade_num5
                         NewRow("CDD_COUNT_ROW") = CountB
-                        If CountB Mod 25 = 1 And CountB <> 1 Then
+                        If CountB Mod page_row = 1 And CountB <> 1 Then
                             NewRow("CDD_TEWNTYFIVE_F") = "1"
                         Else
                             NewRow("CDD_TEWNTYFIVE_F") = ""
@@ -855,7 +854,7 @@ endpro:
 
         ReDim rtnStr(0)
         '至急
-        If strLine.IndexOf("""" & COMMA) > 0 Or strLine.IndexOf(COMMA & """") > 0 Then
+        If strLine.IndexOf(DBLQUOT & COMMA) > 0 Or strLine.IndexOf(COMMA & DBLQUOT) > 0 Then
 
             myAl.AddRange(strLine.Split(COMMA))
             If myAl.Count = 0 Then
