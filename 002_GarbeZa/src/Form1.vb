@@ -53,7 +53,6 @@ Public Class Form1
     ''' Opened on each click and closed in Button1_Click's Finally.
     ''' </summary>
     Private hReader As StreamReader
-    Private Cursors As Cursors
 
     Public Sub New(ByRef paraInfo As clsShareInfo)
         MyBase.New()
@@ -845,9 +844,7 @@ endpro:
     Friend Function CSV2StrAry(ByVal strLine As String, ByRef rtnStr() As String) As Boolean
         Dim myAl As New ArrayList
         Dim aStr As String
-        Dim myQuoor As Integer = 0
         Dim myquoFlg As Boolean = False
-        Dim myDQFlg As Boolean = False
         Dim myAl1 As New ArrayList
         Dim i As Integer
         Dim oneStr As String
