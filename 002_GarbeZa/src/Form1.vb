@@ -806,7 +806,7 @@ Public Class Form1
             box_quant_all = 0
 
             ' intType 1 sends the sheet to the printer.
-            outPint(ds, 1)
+            outPrint(ds, 1)
 
 
             ' Leaving the Try through GoTo still runs Finally.
@@ -929,7 +929,7 @@ endpro:
     ''' intType 0 shows a preview and 1 prints. Any other value does nothing. Errors are shown, not
     ''' rethrown.
     ''' </summary>
-    Public Overridable Sub outPint(ByRef Pds As DataSet, ByVal intType As Integer)
+    Public Overridable Sub outPrint(ByRef Pds As DataSet, ByVal intType As Integer)
         Try
             Dim myPrintClass As New IT2PrintOut.clsPrintOutProc(Info)
 

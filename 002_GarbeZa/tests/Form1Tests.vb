@@ -163,7 +163,7 @@ Public Class Form1Tests
         row("CDD_FINL_DELV_NAME") = "本店"
         ds.Tables(0).Rows.Add(row)
 
-        form.outPint(ds, 0)
+        form.outPrint(ds, 0)
 
         Assert.Equal("本店", PrintedRows("preview: CENTER_DELIVERY_DETAILS")(0)("CDD_FINL_DELV_NAME"))
     End Sub
